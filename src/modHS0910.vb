@@ -115,6 +115,46 @@ Module modHS0910
 #Region "関数宣言"
 
     ''********************************************************************************
+    ''*  処理概要     :初期設定
+    ''*  関数名       :sub初期設定
+    ''*  機能         :INIファイル（KEY=VALUE）を読み、DBに接続して共通オブジェクトと消費税率を設定する
+    ''*  備考         :起動時（MyApplication_Startup）に呼ばれる
+    ''********************************************************************************
+    Public Sub sub初期設定(ByVal strIniPath As String)
+
+        For Each strLine As String In IO.File.ReadAllLines(strIniPath)
+            Dim intPos As Integer = strLine.IndexOf("="c)
+            If intPos < 0 Then Continue For
+            Dim strValue As String = strLine.Substring(intPos + 1).Trim
+            Select Case strLine.Substring(0, intPos).Trim
+                Case "会社" : gintIni会社 = CInt(strValue)
+                Case "店舗" : gintIni店舗 = CInt(strValue)
+                Case "オラクル" : gstrIniオラクル = strValue
+                Case "プリンター" : gstrIniプリンター = strValue
+            End Select
+        Next
+
+        gobjCommDB = New clsCommDB.mclsCommDB
+        gobjCommDB.mcnnMate = New OracleConnection(gstrIniオラクル)
+        gobjCommDB.mcnnMate.Open()
+
+        gobjKMF = New clsKMF.mclsKMF
+        gobjKMF.mcnnMate = gobjCommDB.mcnnMate
+        gobjKMF.mobjcommDB = gobjCommDB
+        gobjSname = New clsSNAME.mclsSNAME
+        gobjSname.mcnnMate = gobjCommDB.mcnnMate
+        gobjSname.mobjcommDB = gobjCommDB
+
+        gdtbTANI = New DataTable
+        gdtbTANI.Columns.Add("CD", GetType(Integer))
+        gdtbTANI.Columns.Add("NM", GetType(String))
+        gdtbTANI.PrimaryKey = New DataColumn() {gdtbTANI.Columns("CD")}
+
+        gdec税率 = GetTaxValue()
+
+    End Sub
+
+    ''********************************************************************************
     ''*  処理概要     :単位設定の取得
     ''*  関数名       :GetSyohnTani
     ''*  戻り値       :文字列(単位設定名称）
