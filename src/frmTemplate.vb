@@ -32,6 +32,21 @@ Public Class frmTemplate
     End Function
 
     ''********************************************************************************
+    ''*  処理概要     :日付入力（mFrmMCalender）
+    ''*  機能         :年月日の直下にカレンダーを開き、選ばれた日付を yyyy/MM/dd でセットする
+    ''********************************************************************************
+    Private Sub txt年月日From_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt年月日From.DoubleClick
+        Dim frmCalender As New mFrmMCalender
+        Dim dtmDate As Date
+
+        If Not Date.TryParse(Me.txt年月日From.Text, dtmDate) Then dtmDate = Today
+        frmCalender.mclMCalender1.SetDate(dtmDate)
+        frmCalender.Location = Me.txt年月日From.PointToScreen(New Point(0, Me.txt年月日From.Height))
+        frmCalender.ShowDialog(Me)
+        If frmCalender.mblnOutFlag Then Me.txt年月日From.Text = Format(frmCalender.mdtmOutDate, "yyyy/MM/dd")
+    End Sub
+
+    ''********************************************************************************
     ''*  処理概要     :請求書の印刷
     ''********************************************************************************
     Private Sub btnPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPrint.Click
