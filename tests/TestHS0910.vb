@@ -16,7 +16,7 @@ Public Class TestHS0910
 
     Friend Shared Sub sub準備(ByVal ParamArray strSQL() As String)
         Dim strIni As String = IO.Path.Combine(IO.Path.GetTempPath(), "HS0910.test.ini")
-        IO.File.WriteAllText(strIni, IO.File.ReadAllText("HS0910.ini").Replace("会社=1", "会社=9"))
+        IO.File.WriteAllText(strIni, IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HS0910.ini")).Replace("会社=1", "会社=9"))
         sub初期設定(strIni)
         For Each strTable In {"SYSTM", "TENPO", "KMF", "SNAME", "TAXMF", "SEIKY"}
             sub実行("DELETE FROM " & strTable & " WHERE KAISYA = 9")
