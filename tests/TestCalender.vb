@@ -2,7 +2,7 @@ Imports Xunit
 Imports HS0910
 
 ''' <summary>
-''' Job 3: the date picker's own key handling (KeyDown with KeyPreview).
+''' The date picker's own key handling (KeyDown with KeyPreview).
 ''' </summary>
 Public Class TestCalender
 

@@ -5,7 +5,7 @@ Imports HS0910
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Job 1 (the start) and the helpers of modHS0910, on company 9 of the MariaDB that stubs/mariadb.sh
+''' The start and the helpers of modHS0910, on company 9 of the MariaDB that stubs/mariadb.sh
 ''' starts. sub準備 sets the program up through sub初期設定 on a test INI after loading the given rows.
 ''' </summary>
 Public Class TestHS0910

@@ -2,7 +2,7 @@ Imports Xunit
 Imports HS0910
 
 ''' <summary>
-''' Job 2: print pressed on the main screen prints one bill per billing customer through rptBill; the
+''' Print pressed on the main screen prints one bill per billing customer through rptBill; the
 ''' engine stand-in writes the pages to standard output.
 ''' </summary>
 Public Class TestPrint
