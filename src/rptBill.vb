@@ -12,7 +12,7 @@ Public Class rptBill
     Private mintSKUBN3 As Integer
     Private mintSeikySEQ As Integer
     Private mlngOldSKUBN_CD As Long = -1
-    Private mlngOldKYAKU_CD As Long = -1
+    Private mlngOldDENP As Long = -1
     Private mlstSum As New List(Of Sum)
     Private mdtbMeisai As New DataTable
 
@@ -281,8 +281,8 @@ Public Class rptBill
             Fields.Item("TANI_NM").Value = ""
             ' A new slip number resets the date, so the date prints only on the first line of each
             ' slip.
-            If mlngOldKYAKU_CD <> CLng(mRow_Main("DENP")) Then mintOldSDate = -1
-            mlngOldKYAKU_CD = CLng(mRow_Main("DENP"))
+            If mlngOldDENP <> CLng(mRow_Main("DENP")) Then mintOldSDate = -1
+            mlngOldDENP = CLng(mRow_Main("DENP"))
             ' Each new billing customer gets its own sequence number for the page header and its
             ' own SKUBN1 to SKUBN3 values; GroupHeader1_Format reads these, so they must be set
             ' here before that header formats.
