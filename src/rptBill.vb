@@ -173,9 +173,9 @@ Public Class rptBill
         Dim curKURI対象_D As Decimal
         Dim curKURI対象_S As Decimal
         Dim curKURI対象_H As Decimal
-        Dim curTAIOU_D As Decimal
-        Dim curTAIOU_S As Decimal
-        Dim curTAIOU_H As Decimal
+        Dim curTAISYOU_D As Decimal
+        Dim curTAISYOU_S As Decimal
+        Dim curTAISYOU_H As Decimal
         Dim curTAX_TOTAL As Decimal = 0
         Dim curTAX_TOTAL_UCHI As Decimal = 0
         Dim lngOldSKUBN_CD As Long = -1
@@ -210,25 +210,25 @@ Public Class rptBill
                 curZENZAN = CDec(row("ZENZAN")) + curKURI対象_D + curKURI対象_S + curKURI対象_H + curTAX_TOTAL
                 curNYU = CDec(row("NYU"))
                 curKURI = curZENZAN - curNYU
-                curTAIOU_D = CDec(row("TAISYOU_D"))
-                curTAIOU_S = CDec(row("TAISYOU_S"))
-                curTAIOU_H = CDec(row("TAISYOU_H"))
+                curTAISYOU_D = CDec(row("TAISYOU_D"))
+                curTAISYOU_S = CDec(row("TAISYOU_S"))
+                curTAISYOU_H = CDec(row("TAISYOU_H"))
                 curTAX_TOTAL = 0
                 curTAX_TOTAL_UCHI = 0
-                If curTAIOU_D <> 0 Then
+                If curTAISYOU_D <> 0 Then
                     ' Tax on the D amount is added on top: tax-included amount minus base, rounded
                     ' by gint端数処理.
-                    curTAX_TOTAL = fncGet税込額(curTAIOU_D, gint端数処理, gdec税率) - curTAIOU_D
+                    curTAX_TOTAL = fncGet税込額(curTAISYOU_D, gint端数処理, gdec税率) - curTAISYOU_D
                 End If
-                If curTAIOU_S <> 0 Then
+                If curTAISYOU_S <> 0 Then
                     ' The S amount already contains tax, so the tax is taken out of it: S minus
                     ' its tax-excluded amount.
-                    curTAX_TOTAL_UCHI = curTAIOU_S - fncGet税抜額(curTAIOU_S, gint端数処理, gdec税率)
+                    curTAX_TOTAL_UCHI = curTAISYOU_S - fncGet税抜額(curTAISYOU_S, gint端数処理, gdec税率)
                 End If
                 ' Sales are shown without tax. For example, D = 1000, S = 1100 whose tax-excluded
                 ' amount is 1000, H = 500: URI = 1000 + 1100 - 100 + 500 = 2500, and TAX adds the
                 ' tax on D to 100.
-                curURI = curTAIOU_D + curTAIOU_S - curTAX_TOTAL_UCHI + curTAIOU_H
+                curURI = curTAISYOU_D + curTAISYOU_S - curTAX_TOTAL_UCHI + curTAISYOU_H
                 curTAX = curTAX_TOTAL + curTAX_TOTAL_UCHI
                 ' With payments printed, the amount due includes the carried-over balance; without
                 ' them, only this period's sales and tax, matching the boxes hidden in
