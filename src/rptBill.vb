@@ -136,7 +136,7 @@ Public Class rptBill
                     ElseIf .mintKKUBN = 1 Then
                         Me.txtBankID.Text = "当座 " & .mlngFKOZA.ToString
                     Else
-                        Me.txtBankID.Text = "" & .mlngFKOZA.ToString
+                        Me.txtBankID.Text = .mlngFKOZA.ToString
                     End If
                 End If
 
@@ -345,9 +345,9 @@ Public Class rptBill
             ' only the postal mark is printed.
             .mudtKMF(0).mlngCD = CLng(Me.txtSKUBN_CD.Text)
             If .fnc顧客_get = True Then
-                Me.txtKYAKU_ZIPCD.Text = "〒" & CStr(.mudtKMF(0).mstrZIPCD)
-                Me.txtKYAKU_ADDR1.Text = CStr(.mudtKMF(0).mstrADDR1)
-                Me.txtKYAKU_ADDR2.Text = CStr(.mudtKMF(0).mstrADDR2)
+                Me.txtKYAKU_ZIPCD.Text = "〒" & .mudtKMF(0).mstrZIPCD
+                Me.txtKYAKU_ADDR1.Text = .mudtKMF(0).mstrADDR1
+                Me.txtKYAKU_ADDR2.Text = .mudtKMF(0).mstrADDR2
             Else
                 Me.txtKYAKU_ZIPCD.Text = "〒"
                 Me.txtKYAKU_ADDR1.Text = ""
