@@ -33,10 +33,9 @@ Public Class mFrmMCalender
 
     Private Sub mFrmMCalender_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
-        ' This must match the calendar's MinDate, because setting SelectionEnd before MinDate
-        ' throws. Every backward move is clamped to it. From 1900/01/03, Up would give 1899/12/27,
-        ' so it stops at 1900/01/01 instead.
-        Dim dtmWork_Date As Date = CDate("1900/01/01")
+        ' Setting SelectionEnd before the calendar's MinDate throws, so every backward move is
+        ' clamped to it. From 1900/01/03, Up would give 1899/12/27, so it stops at 1900/01/01 instead.
+        Dim dtmWork_Date As Date = mclMCalender1.MinDate
 
 
         Select Case e.KeyCode
