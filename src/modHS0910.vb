@@ -166,7 +166,7 @@ Module modHS0910
     Public Function GetSyohnTani(ByVal intTANI As Integer) As String
 
         Dim strName As String
-        Dim arrKye(0) As Object
+        Dim arrKey(0) As Object
         Dim udtRow As DataRow
 
         GetSyohnTani = ""
@@ -175,8 +175,8 @@ Module modHS0910
             Exit Function
         End If
 
-        arrKye(0) = intTANI
-        udtRow = gdtbTANI.Rows.Find(arrKye)
+        arrKey(0) = intTANI
+        udtRow = gdtbTANI.Rows.Find(arrKey)
         If udtRow IsNot Nothing Then
             strName = udtRow.Item("NM").ToString()
         Else
